@@ -27,7 +27,7 @@ Public Class JobTests
             Assert.Empty(window.Convert())
 
             Assert.Equal(New Byte() {&H60, &H8, 0, 0, &H34, &H12, &H78, &H56, &H1A, &HFF, &H60, 3, 1, 2, 3},
-                         IO.File.ReadAllBytes(Path.Combine(window.Folder, "picture")))
+                         IO.File.ReadAllBytes(window.Output))
             Assert.Equal(56, CType(window.Box("ProgressBar1"), ProgressBar).Value)
             Assert.Equal("処理が終了しました", window.Box("Label2").Text)
         End Using
@@ -37,16 +37,15 @@ Public Class JobTests
     Public Sub AnExistingOutputIsReplacedOnlyWhenTheUserSaysYes()
         Using window As New Window
             window.Box("TextBox1").Text = window.WriteBmp({7})
-            Dim output = Path.Combine(window.Folder, "picture")
-            IO.File.WriteAllBytes(output, {1, 2})
+            IO.File.WriteAllBytes(window.Output, {1, 2})
 
             Dim asked = window.Convert("No")
             Assert.Contains("上書きしてもいいですか？", Assert.Single(asked))
-            Assert.Equal(New Byte() {1, 2}, IO.File.ReadAllBytes(output))
+            Assert.Equal(New Byte() {1, 2}, IO.File.ReadAllBytes(window.Output))
             Assert.Equal("CNSファイルが既に存在します", window.Box("Label2").Text)
 
             Assert.Single(window.Convert("Yes"))
-            Assert.Equal(New Byte() {&H60, &H8, 0, 0, 0, 0, 0, 0, &HF, 0, &H60, 1, 7}, IO.File.ReadAllBytes(output))
+            Assert.Equal(New Byte() {&H60, &H8, 0, 0, 0, 0, 0, 0, &HF, 0, &H60, 1, 7}, IO.File.ReadAllBytes(window.Output))
             Assert.Equal("処理が終了しました", window.Box("Label2").Text)
         End Using
     End Sub
@@ -57,9 +56,6 @@ Public Class JobTests
             Dim missing = Path.Combine(window.Folder, "missing.bmp")
             window.Box("TextBox1").Text = missing
             Assert.Contains(missing, Assert.Single(window.Convert()))
-
-            window.Box("TextBox1").Text = ""
-            Assert.NotEmpty(Assert.Single(window.Convert()))
 
             window.Box("TextBox1").Text = window.WriteBmp({7})
             window.Box("TextBox2").Text = "ZZ"

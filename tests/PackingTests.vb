@@ -9,6 +9,9 @@ Public Class PackingTests
         Return Window.Pack(body).Skip(10).ToArray()
     End Function
 
+    ''' <summary>0 to 255 packed as literals: a full run of 255, then a run of one.</summary>
+    Private Shared ReadOnly Literals0To255 As Byte() = New Byte() {96, 255}.Concat(Bytes(0, 255)).Concat(New Byte() {96, 1, 255}).ToArray()
+
     <Fact>
     Public Sub NothingPastOffset54GivesTheHeaderAlone()
         Assert.Equal(New Byte() {&H60, &H8, 0, 0, 0, 0, 0, 0, &HF, 0}, Window.Pack({}))
@@ -16,8 +19,7 @@ Public Class PackingTests
 
     <Fact>
     Public Sub ALiteralRunStartsAnewAfter255Bytes()
-        Assert.Equal(New Byte() {96, 255}.Concat(Bytes(0, 255)).Concat(New Byte() {96, 1, 255}),
-                     Packed(Bytes(0, 256)))
+        Assert.Equal(Literals0To255, Packed(Bytes(0, 256)))
     End Sub
 
     <Fact>
@@ -29,7 +31,7 @@ Public Class PackingTests
     <Fact>
     Public Sub ALongReferenceHoldsLengthAndDistanceAndAFull256ByteMatchAs49()
         Dim body = Bytes(0, 256).Concat(Bytes(0, 256)).Concat(Bytes(0, 20)).ToArray()
-        Assert.Equal(Packed(Bytes(0, 256)).Concat(New Byte() {49, 0, 0, 1, 48, 20, 0, 2}),
+        Assert.Equal(Literals0To255.Concat(New Byte() {49, 0, 0, 1, 48, 20, 0, 2}),
                      Packed(body))
     End Sub
 End Class

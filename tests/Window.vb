@@ -20,15 +20,20 @@ Friend Class Window
         Return Form.Controls(name)
     End Function
 
-    ''' <summary>Writes a BMP whose bytes from offset 54 on are the given ones.</summary>
-    Public Function WriteBmp(ByVal body() As Byte, Optional ByVal name As String = "picture.bmp") As String
+    ''' <summary>Writes picture.bmp, whose bytes from offset 54 on are the given ones; the program's output is picture.</summary>
+    Public Function WriteBmp(ByVal body() As Byte) As String
         Dim bytes(53 + body.Length) As Byte
         bytes(0) = &H42 : bytes(1) = &H4D
         body.CopyTo(bytes, 54)
-        Dim file = Path.Combine(Folder, name)
-        IO.File.WriteAllBytes(file, bytes)
-        Return file
+        IO.File.WriteAllBytes(Output & ".bmp", bytes)
+        Return Output & ".bmp"
     End Function
+
+    Public ReadOnly Property Output As String
+        Get
+            Return Path.Combine(Folder, "picture")
+        End Get
+    End Property
 
     ''' <summary>
     ''' Presses 変換 and answers each message box it opens with the named button; returns their texts.
@@ -55,10 +60,9 @@ Friend Class Window
     ''' <summary>Converts a BMP with the given bytes from offset 54 on, with the boxes as they start, and reads the output.</summary>
     Public Shared Function Pack(ByVal body() As Byte) As Byte()
         Using window As New Window
-            Dim bmp = window.WriteBmp(body)
-            window.Box("TextBox1").Text = bmp
+            window.Box("TextBox1").Text = window.WriteBmp(body)
             Assert.Empty(window.Convert())
-            Return IO.File.ReadAllBytes(Left(bmp, Len(bmp) - 4))
+            Return IO.File.ReadAllBytes(window.Output)
         End Using
     End Function
 
