@@ -69,14 +69,15 @@ Public Class JobTests
     Public Sub DroppingAFileOffersACopyOnlyWhenItExistsAndPutsItsPathInTheBox()
         Using window As New Window
             Dim bmp = window.WriteBmp({7})
+            Dim missingBmp = Path.Combine(window.Folder, "missing.bmp")
             Dim box = CType(window.Box("TextBox1"), IDropTarget)
             Dim drag = Function(paths() As String) New DragEventArgs(New DataObject(DataFormats.FileDrop, paths), 0, 0, 0, DragDropEffects.All, DragDropEffects.None)
 
-            Dim missing = drag({Path.Combine(window.Folder, "missing.bmp"), bmp})
+            Dim missing = drag({missingBmp, bmp})
             box.OnDragEnter(missing)
             Assert.Equal(DragDropEffects.None, missing.Effect)
 
-            Dim present = drag({bmp, Path.Combine(window.Folder, "missing.bmp")})
+            Dim present = drag({bmp, missingBmp})
             box.OnDragEnter(present)
             Assert.Equal(DragDropEffects.Copy, present.Effect)
             box.OnDragDrop(present)

@@ -25,8 +25,9 @@ Friend Class Window
         Dim bytes(53 + body.Length) As Byte
         bytes(0) = &H42 : bytes(1) = &H4D
         body.CopyTo(bytes, 54)
-        IO.File.WriteAllBytes(Output & ".bmp", bytes)
-        Return Output & ".bmp"
+        Dim bmp = Output & ".bmp"
+        IO.File.WriteAllBytes(bmp, bytes)
+        Return bmp
     End Function
 
     Public ReadOnly Property Output As String
