@@ -226,7 +226,7 @@ Public Class Form1
     Private Function Get16BitRGB(ByVal R As Integer, ByVal G As Integer, ByVal B As Integer) As Integer
 
         ' For example, white (255, 255, 255) gives 31×2048 + 63×32 + 31 = 65535.
-        Return CInt(CDbl(R) / (255 / 31) * 2048 + CDbl(G) / (255 / 63) * 32 + CDbl(B) / (255 / 31))
+        Return (R * 31 \ 255) * 2048 + (G * 63 \ 255) * 32 + B * 31 \ 255
     End Function
 
 
@@ -254,7 +254,7 @@ Public Class Form1
 
 
     Private Function バイナリ書込(ByVal strNAM As String, ByVal bytBUF() As Byte, Optional ByVal lngPOS As Integer = 0) As Boolean
-        Dim oFile As FileStream
+        Dim oFile As FileStream = Nothing
         Dim enuMODE As FileMode
 
         ' Offset 0 creates or truncates the file. A positive offset overwrites an existing file
@@ -274,6 +274,7 @@ Public Class Form1
             Return True
 
         Catch oError As Exception
+            If (oFile IsNot Nothing) Then oFile.Close()
             Return False
         End Try
     End Function
@@ -333,9 +334,14 @@ Public Class Form1
             '補正値
             bytRET(9) = CByte("&H" & TextBox3.Text)
 
+            Button1.Enabled = False
             BYTE_CMP()
+            Button1.Enabled = True
 
-            バイナリ書込(strNAM, bytRET, 0)
+            If Not バイナリ書込(strNAM, bytRET, 0) Then
+                MessageBox.Show("CNSファイルを書き込めません")
+                Exit Sub
+            End If
 
             Label2.Text = "処理が終了しました"
 

@@ -58,6 +58,10 @@ Public Class JobTests
             Assert.Contains(missing, Assert.Single(window.Convert()))
 
             window.Box("TextBox1").Text = window.WriteBmp({7})
+            Directory.CreateDirectory(window.Output)
+            Assert.Equal("CNSファイルを書き込めません", Assert.Single(window.Convert()))
+            Assert.Equal("", window.Box("Label2").Text)
+
             window.Box("TextBox2").Text = "ZZ"
             Assert.Contains("ZZ", Assert.Single(window.Convert()))
 
