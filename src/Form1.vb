@@ -155,7 +155,7 @@ Public Class Form1
         Dim lngIDX As Integer
 
         Try
-            lngPOS = lngBUF - CInt(255)
+            lngPOS = lngBUF - 255
             If lngPOS < 54 Then lngPOS = 54
 
             For lngIDX = lngPOS To lngBUF - 1
