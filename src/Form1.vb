@@ -356,7 +356,7 @@ Public Class Form1
         Dim strNAME() As String
         strNAME = CType(e.Data.GetData(DataFormats.FileDrop), String())
 
-        If (strNAME.Length - 1 >= 0) Then
+        If (strNAME.Length > 0) Then
             TextBox1.Text = strNAME(0)
         End If
     End Sub
@@ -367,7 +367,7 @@ Public Class Form1
             Dim strNAME() As String
             strNAME = CType(e.Data.GetData(DataFormats.FileDrop), String())
 
-            If (strNAME.Length - 1 >= 0) Then
+            If (strNAME.Length > 0) Then
                 If File.Exists(strNAME(0)) Then
                     e.Effect = DragDropEffects.Copy
                 End If
